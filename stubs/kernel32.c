@@ -64,7 +64,6 @@ static void find(const char *text, const char *section, const char *key, struct 
     const char *start, *end, *stop, *s, *eq, *k;
     size_t n;
     int in = 0;
-    memset(p, 0, sizeof *p);
     for (start = text; *start; start = *end ? end + 1 : end) {
         end = strchr(start, '\n');
         if (!end)
