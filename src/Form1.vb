@@ -52,7 +52,7 @@ Public Class Form1
                     gh = Strings.Left(gh, iPos - 1)
                     cserver.Text = gh
                     ' The value is saved before Close disposes the form.
-                    Button2.PerformClick()
+                    Button2_Click(Button2, EventArgs.Empty)
                     Me.Close()
                 End If
                 objHttp = Nothing
@@ -65,7 +65,7 @@ Public Class Form1
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Try
             Dim path As String = Application.StartupPath & "\netcfg.ini"
-            WriteINI("nettime", "cserver", cserver.Text, path)
+            If WriteINI("nettime", "cserver", cserver.Text, path) = 0 Then MsgBox("错误！！！！")
         Catch oni As Exception
             MsgBox("错误！！！！")
         End Try
@@ -99,6 +99,6 @@ Public Class Form1
 
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Button1.PerformClick()
+        Button1_Click(Button1, EventArgs.Empty)
     End Sub
 End Class

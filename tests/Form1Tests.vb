@@ -11,10 +11,10 @@ Public Class Form1Tests
     Private ReadOnly FormPath As String = Application.StartupPath & "\netcfg.ini"
     Private ReadOnly IniFile As String = Path.Combine(Application.StartupPath, "netcfg.ini")
 
-    ' Clicks a button of a form that is not shown, as PerformClick does not: showing Form1
+    ' Raises an event of a control that is not shown, as PerformClick does not: showing Form1
     ' would fetch the network time.
-    Private Shared Sub Click(ByVal button As Button)
-        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, {EventArgs.Empty})
+    Private Shared Sub Raise(ByVal control As Control, ByVal method As String)
+        control.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
     End Sub
 
     <Fact>
@@ -22,7 +22,7 @@ Public Class Form1Tests
         File.Delete(IniFile)
         Using form As New Form1()
             form.cserver.Text = "15 Dec 2026 10:20:30"
-            Click(form.Button2)
+            Raise(form.Button2, "OnClick")
             Assert.Equal("15 Dec 2026 10:20:30", form.GetINI("nettime", "cserver", "123", FormPath))
         End Using
     End Sub
@@ -32,9 +32,9 @@ Public Class Form1Tests
         File.WriteAllLines(IniFile, {"[other]", "cserver=a", "[NetTime]", "keep=1", "", "[last]"})
         Using form As New Form1()
             form.cserver.Text = "first"
-            Click(form.Button2)
+            Raise(form.Button2, "OnClick")
             form.cserver.Text = "second"
-            Click(form.Button2)
+            Raise(form.Button2, "OnClick")
             Assert.Equal({"[other]", "cserver=a", "[NetTime]", "keep=1", "cserver=second", "", "[last]"}, File.ReadAllLines(IniFile))
             Assert.Equal("second", form.GetINI("nettime", "cserver", "123", FormPath))
         End Using
@@ -74,7 +74,8 @@ Public Class Form1Tests
         File.Delete(IniFile)
         Dim server As Task = Serve("HTTP/1.1 200 OK" & vbCrLf & "Date: Tue, 15 Dec 2026 10:20:30 GMT" & vbCrLf & "Content-Length: 0" & vbCrLf & vbCrLf)
         Dim form As New Form1()
-        form.Show()
+        ' Windows raises Load before the form is visible.
+        Raise(form, "OnLoad")
         Assert.True(server.Wait(10000))
         Assert.True(form.IsDisposed)
         Assert.Equal({"[nettime]", "cserver=15 Dec 2026 10:20:30"}, File.ReadAllLines(IniFile))
