@@ -97,19 +97,18 @@ static void find(const char *text, const char *section, const char *key, struct 
 int GetPrivateProfileStringA(const char *section, const char *key, const char *deflt,
                              char *buffer, int size, const char *file)
 {
-    char *text = read_file(file);
+    char *text;
     struct place p = {0};
     const char *value = deflt ? deflt : "";
     size_t n = strlen(value);
+    if (size <= 0)
+        return 0;
+    text = read_file(file);
     if (text)
         find(text, section, key, &p);
     if (p.line) {
         value = p.value;
         n = p.value_len;
-    }
-    if (size <= 0) {
-        free(text);
-        return 0;
     }
     if (n > (size_t)size - 1)
         n = size - 1;
