@@ -1,8 +1,3 @@
-Imports System.CodeDom
-Imports System.IO
-Imports System.Runtime.CompilerServices
-Imports System.Windows.Forms.VisualStyles.VisualStyleElement
-Imports Microsoft.Win32
 Public Class Form1
 
     Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
