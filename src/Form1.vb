@@ -39,11 +39,11 @@ Public Class Form1
                 gh = .getAllResponseHeaders()
                 ' The Date header has the form "Date: weekday, day month year time GMT"; the text
                 ' between the comma and " GMT" is kept.
-                iPos = InStr(1, gh, "date:", 1)
+                iPos = InStr(1, gh, "date:", CompareMethod.Text)
                 If iPos > 0 Then
-                    iPos = InStr(iPos, gh, ",", 1)
+                    iPos = InStr(iPos, gh, ",", CompareMethod.Text)
                     gh = Trim(Mid(gh, iPos + 1))
-                    iPos = InStr(1, gh, " GMT", 1)
+                    iPos = InStr(1, gh, " GMT", CompareMethod.Text)
                     gh = Strings.Left(gh, iPos - 1)
                     cserver.Text = gh
                     ' The value is saved before Close disposes the form.
