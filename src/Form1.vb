@@ -4,7 +4,7 @@ Public Class Form1
     Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim gh
+        Dim headers
         Dim iPos
         Dim ObjQuery, objItem
         '----------------------------------------------------------------
@@ -36,16 +36,16 @@ Public Class Form1
             .Send()
             If .Readystate <> 4 Then
             Else
-                gh = .getAllResponseHeaders()
+                headers = .getAllResponseHeaders()
                 ' The Date header has the form "Date: weekday, day month year time GMT"; the text
                 ' between the comma and " GMT" is kept.
-                iPos = InStr(1, gh, "date:", CompareMethod.Text)
+                iPos = InStr(1, headers, "date:", CompareMethod.Text)
                 If iPos > 0 Then
-                    iPos = InStr(iPos, gh, ",", CompareMethod.Text)
-                    gh = Trim(Mid(gh, iPos + 1))
-                    iPos = InStr(1, gh, " GMT", CompareMethod.Text)
-                    gh = Strings.Left(gh, iPos - 1)
-                    cserver.Text = gh
+                    iPos = InStr(iPos, headers, ",", CompareMethod.Text)
+                    headers = Trim(Mid(headers, iPos + 1))
+                    iPos = InStr(1, headers, " GMT", CompareMethod.Text)
+                    headers = Strings.Left(headers, iPos - 1)
+                    cserver.Text = headers
                     ' The value is saved before Close disposes the form.
                     Button2_Click(Button2, EventArgs.Empty)
                     Me.Close()
@@ -61,7 +61,7 @@ Public Class Form1
         Try
             Dim path As String = Application.StartupPath & "\netcfg.ini"
             If WriteINI("nettime", "cserver", cserver.Text, path) = 0 Then MsgBox("错误！！！！")
-        Catch oni As Exception
+        Catch ex As Exception
             MsgBox("错误！！！！")
         End Try
     End Sub
@@ -71,7 +71,7 @@ Public Class Form1
             Dim path As String = Application.StartupPath & "\netcfg.ini"
             ' "123" is returned when the key or file is absent.
             MsgBox(GetINI("nettime", "cserver", "123", path))
-        Catch oni As Exception
+        Catch ex As Exception
             MsgBox("错误！！！！")
         End Try
     End Sub
