@@ -76,20 +76,20 @@ Public Class Form1
         End Try
     End Sub
 
-    Public Function GetINI(ByVal Section As String, ByVal AppName As String, _
+    Public Function GetINI(ByVal Section As String, ByVal KeyName As String, _
                 ByVal lpDefault As String, ByVal FileName As String) As String
         Dim buffer As String
 
         buffer = LSet(buffer, 256)
-        GetPrivateProfileString(Section, AppName, lpDefault, buffer, Len(buffer), FileName)
+        GetPrivateProfileString(Section, KeyName, lpDefault, buffer, Len(buffer), FileName)
         ' The API null-terminates the value inside the 256-character buffer, so the text is cut at
         ' the first Chr(0).
         GetINI = Strings.Left(buffer, InStr(buffer, Chr(0)) - 1)
     End Function
 
-    Public Function WriteINI(ByVal Section As String, ByVal AppName As String, _
-                ByVal lpDefault As String, ByVal FileName As String) As Long
-        WriteINI = WritePrivateProfileString(Section, AppName, lpDefault, FileName)
+    Public Function WriteINI(ByVal Section As String, ByVal KeyName As String, _
+                ByVal Value As String, ByVal FileName As String) As Long
+        WriteINI = WritePrivateProfileString(Section, KeyName, Value, FileName)
     End Function
 
 
